@@ -201,7 +201,7 @@ Partial Public Class RVMain
         Try 
             'Objekte-StringArray bauen: 
             Dim arrObjekte As String() = {"000000-000-000"}
-            Dim m_UserID As String = ""
+            Dim m_UserID As String = CStr(m_UID)
 
             'Job Erstellen
             Dim reportpath As String = PlugInManager.ReportsPath
@@ -219,6 +219,11 @@ Partial Public Class RVMain
             ' The dialog calls back here both to get its data and to run the Word and Excel
             ' template report types.
             AddHandler impUniv.UpdateReportDataSetEvent, AddressOf UpdateReportDataSet
+            m_ReportWindows.Add(impUniv.ID, impUniv)
+            AddHandler impUniv.FormClosing, AddressOf ReportFormClosing
+            AddHandler impUniv.ArrangeClicked, AddressOf ArrangeReportWindows
+            AddHandler impUniv.MinimizeClicked, AddressOf MinimizeWindows
+            AddHandler impUniv.RestoreClicked, AddressOf RestoreWindows
             impUniv.StartPosition = FormStartPosition.CenterScreen
             impUniv.Show()
 
