@@ -124,12 +124,13 @@ Partial Public Class RVMain
 
             InitializeControlState()
 
+            PManager = PlugInManager
+
             LoadWPFMainControl()
 
             Me.host.Cursor = Cursors.Arrow
-
-            PManager = PlugInManager
         Catch ex As Exception
+            LogHandler.ShowError(GetType(RVMain), "Fehler beim Laden!" & ex.Message, ex)
         End Try
     End Sub
 
@@ -251,7 +252,7 @@ Partial Public Class RVMain
                 If Not universe Is Nothing AndAlso universe.Tables.Count > 0 AndAlso universe.Tables.Contains("Rechnungen") Then
                     ' The file goes to the user's Documents folder, named report name, underscore,
                     ' timestamp and ".docx", so repeated runs of one report get separate files.
-                    Dim outputPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), e.ReportName & "_" & Now.ToString("yyyyMMddhhmmss") & ".docx")
+                    Dim outputPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), e.ReportName & "_" & Now.ToString("yyyyMMddHHmmss") & ".docx")
 
                     TORTERIO.BLL.Report.Word.NewWordFromTemplate(Me.m_datasource, e.ReportPath, outputPath, universe.Tables("Rechnungen"))
 
