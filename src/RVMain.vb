@@ -202,31 +202,31 @@ Partial Public Class RVMain
         Try 
             'Objekte-StringArray bauen: 
             Dim arrObjekte As String() = {"000000-000-000"}
-            Dim m_UserID As String = CStr(m_UID)
+            Dim userID As String = CStr(m_UID)
 
             'Job Erstellen
             Dim reportpath As String = PlugInManager.ReportsPath
             ' If no user is signed in, reading CurrentUser.Name raises here, and the catch below
             ' reports the error.
-            Dim impUniv As New FReports(reportpath,
-                                         "RV",
-                                         arrObjekte,
-                                         m_datasource.Connection,
-                                         m_UserID,
-                                         DRARALIOSecurityProvider.CurrentUser.Name,
-                                         ReportWindowStyle.MDI,
-                                         EnumReportAusgabe.Standard) With {.Filter = FReports.FilterScope.Alle}
+            Dim reportWindow As New FReports(reportpath,
+                                              "RV",
+                                              arrObjekte,
+                                              m_datasource.Connection,
+                                              userID,
+                                              DRARALIOSecurityProvider.CurrentUser.Name,
+                                              ReportWindowStyle.MDI,
+                                              EnumReportAusgabe.Standard) With {.Filter = FReports.FilterScope.Alle}
 
             ' The dialog calls back here both to get its data and to run the Word and Excel
             ' template report types.
-            AddHandler impUniv.UpdateReportDataSetEvent, AddressOf UpdateReportDataSet
-            m_ReportWindows.Add(impUniv.ID, impUniv)
-            AddHandler impUniv.FormClosing, AddressOf ReportFormClosing
-            AddHandler impUniv.ArrangeClicked, AddressOf ArrangeReportWindows
-            AddHandler impUniv.MinimizeClicked, AddressOf MinimizeWindows
-            AddHandler impUniv.RestoreClicked, AddressOf RestoreWindows
-            impUniv.StartPosition = FormStartPosition.CenterScreen
-            impUniv.Show()
+            AddHandler reportWindow.UpdateReportDataSetEvent, AddressOf UpdateReportDataSet
+            m_ReportWindows.Add(reportWindow.ID, reportWindow)
+            AddHandler reportWindow.FormClosing, AddressOf ReportFormClosing
+            AddHandler reportWindow.ArrangeClicked, AddressOf ArrangeReportWindows
+            AddHandler reportWindow.MinimizeClicked, AddressOf MinimizeWindows
+            AddHandler reportWindow.RestoreClicked, AddressOf RestoreWindows
+            reportWindow.StartPosition = FormStartPosition.CenterScreen
+            reportWindow.Show()
 
         Catch ex As Exception
             LogHandler.ShowError(GetType(Rechnungsverwaltung.Core.FReport), "Fehler beim Report!" & ex.Message, ex)
